@@ -143,7 +143,10 @@ Namespace ILOG.CPLEX
 
         ' A basic column's reduced cost is zero by definition; GLOP leaves rounding noise there.
         Public Function GetReducedCosts(vars() As INumVar) As Double()
-            Return Array.ConvertAll(vars, Function(v) If(CType(v, NumVar).Variable.BasisStatus() = Solver.BasisStatus.BASIC, 0.0, CType(v, NumVar).Variable.ReducedCost()))
+            Return Array.ConvertAll(vars, Function(v)
+                                              Dim variable As Variable = CType(v, NumVar).Variable
+                                              Return If(variable.BasisStatus() = Solver.BasisStatus.BASIC, 0.0, variable.ReducedCost())
+                                          End Function)
         End Function
 
         Public Function GetDuals(ranges() As IRange) As Double()
@@ -154,7 +157,10 @@ Namespace ILOG.CPLEX
         ' nonbasic, that is at its bound.
         Public Function GetSlacks(ranges() As IRange) As Double()
             Dim activities() As Double = _solver.ComputeConstraintActivities()
-            Return Array.ConvertAll(ranges, Function(r) If(CType(r, Range).Constraint.BasisStatus() = Solver.BasisStatus.BASIC, CType(r, Range).Constraint.Ub() - activities(CType(r, Range).Constraint.Index()), 0.0))
+            Return Array.ConvertAll(ranges, Function(r)
+                                                Dim constraint As Constraint = CType(r, Range).Constraint
+                                                Return If(constraint.BasisStatus() = Solver.BasisStatus.BASIC, constraint.Ub() - activities(constraint.Index()), 0.0)
+                                            End Function)
         End Function
 
         Public Function Output() As IO.TextWriter
